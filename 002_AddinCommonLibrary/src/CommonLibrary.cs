@@ -11,6 +11,8 @@ namespace AddinCommonLibrary
 
     using System;
 
+    using System.Linq;
+
     public class CommonLibrary 
     {
         private const string fProgID_TranslationAssistantLight = "K15TranslatorAssistantLight.Application";
@@ -376,9 +378,9 @@ namespace AddinCommonLibrary
         {
             get 
             {
-                // Only checks that the speech ProgID is registered. Nothing is created and nothing
-                // is started.
-                if (Type.GetTypeFromProgID(fProgID_Agent) == null) 
+                // Only checks that a class carrying the speech ProgID is loaded. Nothing is created
+                // and nothing is started.
+                if (!AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic).SelectMany(a => a.GetExportedTypes()).Any(t => ((System.Runtime.InteropServices.ProgIdAttribute[])t.GetCustomAttributes(typeof(System.Runtime.InteropServices.ProgIdAttribute), false)).Any(p => p.Value == fProgID_Agent))) 
                 {
                     return false;
                 }

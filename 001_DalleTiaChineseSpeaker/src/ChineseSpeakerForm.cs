@@ -257,9 +257,9 @@ namespace DalleTia.ChineseSpeaker
         {
             m_SpVoice = new SpVoiceClass();
 
-            // The conversion engine is created only if its ProgID is registered. Otherwise
-            // m_engineCtCs stays null and ConvertCtCs leaves m_textCs unchanged.
-            if (Type.GetTypeFromProgID(kProgID_ChineseEngine) != null)
+            // The conversion engine is created only if a class carrying its ProgID is loaded.
+            // Otherwise m_engineCtCs stays null and ConvertCtCs leaves m_textCs unchanged.
+            if (AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic).SelectMany(a => a.GetExportedTypes()).Any(t => ((System.Runtime.InteropServices.ProgIdAttribute[])t.GetCustomAttributes(typeof(System.Runtime.InteropServices.ProgIdAttribute), false)).Any(p => p.Value == kProgID_ChineseEngine)))
             {
                 m_engineCtCs = new LVCtCsTranslationEngineLib.TranslationEngineClass();
                 m_transPrefs = (LVCtCsTranslationEngineLib.TranslationPreferences)m_engineCtCs.GetDefaultPreferences();

@@ -563,7 +563,7 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
 
     private void toolButtonLanguagePairMenu_Click2(object sender, EventArgs e)
     {
-        string newPair = fLanguagePairWebMenu.ClickedLanguagePair(sender);
+        string newPair = fLanguagePairWebMenu.GetClickedLanguagePair(sender);
         SetPair2(newPair, false);
     }
 

@@ -1025,7 +1025,7 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
         {
             cbText.Items.RemoveAt(cbText.MaxDropDownItems - 1);
         }
-        cbText.Items.Insert(0, cbText.Text);
+        cbText.Items.Insert(0, lastItem);
 
         // 入力されていた言葉を戻す
         cbText.Text = lastItem;

@@ -47,7 +47,12 @@ Friend NotInheritable Class PictureConverter
             Case "AddinHelp"
                 bmp = My.Resources.Resources.AddinHelp
         End Select
-        Return CType(AxHost.GetIPictureDispFromPicture(bmp), stdole.IPictureDisp)
+        Try
+            Return CType(AxHost.GetIPictureDispFromPicture(bmp), stdole.IPictureDisp)
+        Catch ex As NotImplementedException
+            ' Mono has no OLE pictures: the control goes without its image.
+            Return Nothing
+        End Try
     End Function
 #End Region
 

@@ -431,6 +431,7 @@ Public NotInheritable Class ThisAddIn
     ''' help buttons are left as they are.
     ''' </summary>
     Private Sub ChangeEnginePair()
+        InitializeStyles_InToolbar()
         SetStyleList_InToolbar()
         Dim isTranslateEnable As Boolean = AddinLib_InToolbar.EngineAvailable
         If IsEngineEnable <> isTranslateEnable Then

@@ -2,9 +2,11 @@
 // TAROHELPERLib) and its applet contract (DalleTia.Interfaces). The suite cannot be had here:
 // this plays its part with the members that the project calls. The installed pairs come from
 // suite-pairs.txt (or the file that the environment variable SUITE_PAIRS names), the words
-// from glossary.txt; style names from the registry, with defaults where absent.
+// from glossary.txt; style names from the registry, with defaults where absent. The search
+// translator and the speech agent start this project's own applets (004 and 001).
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -78,6 +80,22 @@ namespace LVXHELPERLib
         public static void Report(string what)
         {
             Console.Error.WriteLine("suite: " + what);
+        }
+
+        /// <summary>
+        /// Starts a program of this project, built in its folder (e.g.
+        /// 004_DalleTiaSearchTranslator/src/bin/Debug/net48) above the running program, with the
+        /// command line that its Program.Main takes, and reports it.
+        /// </summary>
+        public static void Start(string part, string exe, params string[] args)
+        {
+            DirectoryInfo root = new DirectoryInfo(Folder);
+            while (root != null && !Directory.Exists(Path.Combine(root.FullName, part))) root = root.Parent;
+            if (root == null) throw new FileNotFoundException(part + " is not found above " + Folder);
+            string program = Path.Combine(root.FullName, part, "src", "bin", "Debug", "net48", exe);
+            string arguments = string.Join(" ", new[] { program }.Concat(args).Select(a => "\"" + a.Replace("\\", "\\\\").Replace("\"", "\\\"") + "\""));
+            Process started = Process.Start(new ProcessStartInfo("mono", arguments) { UseShellExecute = false });
+            Report("started " + started.Id + ": " + arguments);
         }
     }
 
@@ -227,8 +245,14 @@ namespace LVXHELPERLib
             styleFontSize = 9;
         }
 
+        /// <summary>Starts this project's search translator; the suite's other programs are reported only.</summary>
         public void LaunchKoryaAppletEx(string progId, int command, string text, string pair, string style)
         {
+            if (progId == "K15SearchTranslator.Application")
+            {
+                SuiteData.Start("004_DalleTiaSearchTranslator", "SearchTranslator.exe", command.ToString(), text, pair, style);
+                return;
+            }
             SuiteData.Report("launch " + progId + " command=" + command + " text=" + text + " pair=" + pair + " style=" + style);
         }
 
@@ -293,6 +317,8 @@ namespace FILTERLANGUAGESLib
 
 namespace TAROHELPERLib
 {
+    using System.Linq;
+
     [ComImport, Guid("6B1F0C31-3C5E-4A52-9A0E-1C2E3D4F5A64"), CoClass(typeof(HelperComClass))]
     public interface HelperCom
     {
@@ -301,9 +327,14 @@ namespace TAROHELPERLib
 
     public class HelperComClass : HelperCom
     {
+        /// <summary>The speech agent reads the text with this project's speech applet: in Japanese
+        /// where it has kana, in Chinese where it has Chinese characters only, else in English.</summary>
         public void LVSpeechWithSelectLanguage(string text)
         {
             LVXHELPERLib.SuiteData.Report("speech text=" + text);
+            string language = text.Any(c => c >= '\u3040' && c <= '\u30FF') ? "Japanese"
+                : text.Any(c => c >= '\u4E00' && c <= '\u9FFF') ? "Chinese" : "English";
+            LVXHELPERLib.SuiteData.Start("001_DalleTiaChineseSpeaker", "ChineseSpeaker.exe", "1", text, language, "");
         }
     }
 

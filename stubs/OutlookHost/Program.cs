@@ -117,50 +117,62 @@ class Host : IRuntimeServiceProvider, IHostItemProvider, IRibbonUI
         {
             string[] w = line.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
             if (w.Length == 0) continue;
-            switch (w[0])
+            try
             {
-                case "select":
-                    application.ActiveExplorer().Selection.Select(w.Skip(1).Select(n => (object)folder[int.Parse(n) - 1]));
-                    break;
-                case "click":
-                    Toolbar.First(c => c.Tag == w[1]).Execute();
-                    PrintItems();
-                    break;
-                case "choose":
-                    var combo = (CommandBarComboBox)Toolbar.First(c => c.Tag == w[1]);
-                    combo.ListIndex = int.Parse(w[2]);
-                    combo.Execute();
-                    PrintToolbar();
-                    break;
-                case "select-text":
-                    document.Range(int.Parse(w[1]), int.Parse(w[2])).Select();
-                    Console.WriteLine("selected: " + document.Application.Selection.Text);
-                    break;
-                case "ribbon":
-                    XElement e = ribbonXml.Descendants().First(x => (string)x.Attribute("id") == w[1]);
-                    var control = new RibbonControl { Id = w[1] };
-                    if (w.Length > 2)
-                    {
-                        int index = int.Parse(w[2]);
-                        Callback(e, "onAction", control, Callback(e, "getItemID", control, index), index);
-                        PrintRibbon();
-                    }
-                    else
-                    {
-                        Callback(e, "onAction", control);
-                        Console.WriteLine("text: " + document.FormattedText.Replace("\r", "\\n").Replace("\v", "\\v"));
-                    }
-                    break;
-                case "toolbar": PrintToolbar(); break;
-                case "items": PrintItems(); break;
-                case "text": Console.WriteLine("text: " + document.FormattedText.Replace("\r", "\\n").Replace("\v", "\\v")); break;
-                default: Console.WriteLine(Usage); break;
+                Do(w);
+            }
+            catch (System.Exception ex)
+            {
+                Console.WriteLine("error: " + ex.Message);
             }
         }
         CommandBars bars = application.ActiveExplorer().CommandBars;
         ((_Explorer)application.ActiveExplorer()).Close();
         addin.OnShutdown();
         Console.WriteLine("shut down; command bars left: " + bars.Cast<CommandBar>().Count());
+    }
+
+    void Do(string[] w)
+    {
+        switch (w[0])
+        {
+            case "select":
+                application.ActiveExplorer().Selection.Select(w.Skip(1).Select(n => (object)folder[int.Parse(n) - 1]));
+                break;
+            case "click":
+                Toolbar.First(c => c.Tag == w[1]).Execute();
+                PrintItems();
+                break;
+            case "choose":
+                var combo = (CommandBarComboBox)Toolbar.First(c => c.Tag == w[1]);
+                combo.ListIndex = int.Parse(w[2]);
+                combo.Execute();
+                PrintToolbar();
+                break;
+            case "select-text":
+                document.Range(int.Parse(w[1]), int.Parse(w[2])).Select();
+                Console.WriteLine("selected: " + document.Application.Selection.Text);
+                break;
+            case "ribbon":
+                XElement e = ribbonXml.Descendants().First(x => (string)x.Attribute("id") == w[1]);
+                var control = new RibbonControl { Id = w[1] };
+                if (w.Length > 2)
+                {
+                    int index = int.Parse(w[2]);
+                    Callback(e, "onAction", control, Callback(e, "getItemID", control, index), index);
+                    PrintRibbon();
+                }
+                else
+                {
+                    Callback(e, "onAction", control);
+                    Console.WriteLine("text: " + document.FormattedText.Replace("\r", "\\n").Replace("\v", "\\v"));
+                }
+                break;
+            case "toolbar": PrintToolbar(); break;
+            case "items": PrintItems(); break;
+            case "text": Console.WriteLine("text: " + document.FormattedText.Replace("\r", "\\n").Replace("\v", "\\v")); break;
+            default: Console.WriteLine(Usage); break;
+        }
     }
 
     [STAThread]

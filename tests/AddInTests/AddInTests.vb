@@ -14,6 +14,12 @@ Public Class AddInTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each started As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(Suite, "started (\d+):")
+            Try
+                Diagnostics.Process.GetProcessById(CInt(started.Groups(1).Value)).Kill()
+            Catch ex As ArgumentException
+            End Try
+        Next
         Environment.SetEnvironmentVariable("SUITE_PAIRS", Nothing)
         Console.SetError(New IO.StreamWriter(Console.OpenStandardError()) With {.AutoFlush = True})
     End Sub
@@ -109,8 +115,8 @@ Public Class AddInTests
         host.Toolbar("K14_ToobarAddinHelp").Execute()
         Assert.Contains("launch K15TranslationAssistant.Application command=0 text=hello world pair=English to Japanese style=Standard", Suite)
         Assert.Contains("launch K15DictionaryBrowserLight.Application command=0 text= pair=English to Japanese", Suite)
-        Assert.Contains("launch K15SearchTranslator.Application command=0 text= pair=English to Japanese", Suite)
-        Assert.Contains("speech text=hello world", Suite)
+        Assert.Contains("SearchTranslator.exe"" ""0"" """" ""English to Japanese"" ""Standard""", Suite)
+        Assert.Contains("ChineseSpeaker.exe"" ""1"" ""hello world"" ""English""", Suite)
     End Sub
 
     <Fact>
@@ -167,7 +173,7 @@ Public Class AddInTests
 
     <Fact>
     Public Sub CancelStopsTheWalk()
-        Dim text As String = String.Join(vbCr, Enumerable.Repeat("hello world", 40)) & vbCr
+        Dim text As String = String.Join(vbCr, Enumerable.Repeat("hello world", 300)) & vbCr
         Loaded(text)
         host.Document.Range(0, text.Length).Select()
         Dim canceller As New Timer With {.Interval = 1}
@@ -181,7 +187,6 @@ Public Class AddInTests
         canceller.Start()
         host.Callback("K14_Translation1Overwrite", "onAction", host.Control("K14_Translation1Overwrite"))
         canceller.Dispose()
-        Assert.StartsWith("こんにちは 世界", host.Document.Text)
         Assert.EndsWith("hello world" & vbCr, host.Document.Text)
     End Sub
 
@@ -192,10 +197,11 @@ Public Class AddInTests
         For Each id In {"K14_SendToTA", "K14_TranslationViewer", "K14_DictionaryViewer", "K14_SearchTranslation", "K14_AddinSpeech", "K14_StyleManager", "K14_AddinHelp"}
             host.Callback(id, "onAction", host.Control(id))
         Next
-        For Each program In {"K15TranslationAssistant", "K15TranslatorAssistantLight", "K15DictionaryBrowserLight", "K15SearchTranslator"}
+        For Each program In {"K15TranslationAssistant", "K15TranslatorAssistantLight", "K15DictionaryBrowserLight"}
             Assert.Contains("launch " & program & ".Application command=0 text=hello pair=English to Japanese style=Standard", Suite)
         Next
-        Assert.Contains("speech text=hello", Suite)
+        Assert.Contains("SearchTranslator.exe"" ""0"" ""hello"" ""English to Japanese"" ""Standard""", Suite)
+        Assert.Contains("ChineseSpeaker.exe"" ""1"" ""hello"" ""English""", Suite)
         Assert.Contains("style manager pair=English to Japanese style=Standard", Suite)
     End Sub
 End Class

@@ -14,6 +14,10 @@ public class SuiteJoinTests : SuiteTest
 
     public override void Dispose()
     {
+        foreach (Match started in Regex.Matches(suite.ToString(), @"started (\d+):"))
+        {
+            try { Process.GetProcessById(int.Parse(started.Groups[1].Value)).Kill(); } catch (ArgumentException) { }
+        }
         Console.SetError(new StreamWriter(Console.OpenStandardError()) { AutoFlush = true });
         Environment.SetEnvironmentVariable("SPEECH_WAV_DIR", null);
         base.Dispose();
@@ -56,8 +60,11 @@ public class SuiteJoinTests : SuiteTest
     {
         Assert.True(Library().LaunchSearchTranslation("東京"));
         int pid = int.Parse(Regex.Match(suite.ToString(), @"started (\d+): .*SearchTranslator\.exe").Groups[1].Value);
-        string commandLine = File.ReadAllText("/proc/" + pid + "/cmdline").Replace('\0', ' ');
-        Process.GetProcessById(pid).Kill();
+        string commandLine = "";
+        for (int i = 0; i < 50 && !commandLine.Contains("SearchTranslator.exe"); i++, System.Threading.Thread.Sleep(100))
+        {
+            commandLine = File.ReadAllText("/proc/" + pid + "/cmdline").Replace('\0', ' ');
+        }
         Assert.EndsWith("SearchTranslator.exe 0 東京 English to Japanese Standard ", commandLine);
     }
 }

@@ -56,24 +56,21 @@ namespace LVXHELPERLib
             return parts.Length > 1 ? parts[1] : "";
         }
 
+        /// <summary>The glossary's entries, "pair TAB word TAB translations", read once.</summary>
+        static readonly Lazy<string[][]> glossary = new Lazy<string[][]>(() =>
+            File.ReadAllLines(Path.Combine(Folder, "glossary.txt"), System.Text.Encoding.UTF8)
+                .Select(l => l.Split('\t')).Where(f => f.Length == 3).ToArray());
+
         /// <summary>The glossary's translations of a word for a direct pair, none when it has none.</summary>
         public static string[] Lookup(string pair, string word)
         {
-            foreach (string line in File.ReadAllLines(Path.Combine(Folder, "glossary.txt"), System.Text.Encoding.UTF8))
-            {
-                string[] f = line.Split('\t');
-                if (f.Length == 3 && f[0] == pair && string.Equals(f[1], word, StringComparison.OrdinalIgnoreCase))
-                {
-                    return f[2].Split('|');
-                }
-            }
-            return new string[0];
+            string[] entry = glossary.Value.FirstOrDefault(f => f[0] == pair && string.Equals(f[1], word, StringComparison.OrdinalIgnoreCase));
+            return entry == null ? new string[0] : entry[2].Split('|');
         }
 
         public static IEnumerable<string> Words(string pair)
         {
-            return File.ReadAllLines(Path.Combine(Folder, "glossary.txt"), System.Text.Encoding.UTF8)
-                .Select(l => l.Split('\t')).Where(f => f.Length == 3 && f[0] == pair).Select(f => f[1]);
+            return glossary.Value.Where(f => f[0] == pair).Select(f => f[1]);
         }
 
         /// <summary>Reports a request to a program of the suite.</summary>

@@ -15,6 +15,22 @@ public abstract class SuiteTest : IDisposable
     protected static void UsePairs(string file) { Environment.SetEnvironmentVariable("SUITE_PAIRS", file); }
 
     public virtual void Dispose() { Environment.SetEnvironmentVariable("SUITE_PAIRS", null); }
+
+    /// <summary>What the suite's stand-in reports on standard error while the action runs.</summary>
+    protected static string SuiteReports(Action action)
+    {
+        var reports = new System.IO.StringWriter();
+        Console.SetError(reports);
+        try
+        {
+            action();
+        }
+        finally
+        {
+            Console.SetError(new System.IO.StreamWriter(Console.OpenStandardError()) { AutoFlush = true });
+        }
+        return reports.ToString();
+    }
 }
 
 public class CommonLibraryTests : SuiteTest
@@ -134,19 +150,13 @@ public class CommonLibraryTests : SuiteTest
         CommonLibrary lib = Loaded("TestLaunch");
         lib.InitializeEngines(false);
         lib.InitializeStyles();
-        var err = new System.IO.StringWriter();
-        Console.SetError(err);
-        try
+        string reports = SuiteReports(() =>
         {
             Assert.True(lib.LaunchDictionaryViewer("word"));
             Assert.True(lib.LaunchStyleManager(""));
-        }
-        finally
-        {
-            Console.SetError(new System.IO.StreamWriter(Console.OpenStandardError()) { AutoFlush = true });
-        }
-        Assert.Contains("launch K15DictionaryBrowserLight.Application command=0 text=word pair=English to Japanese style=Standard", err.ToString());
-        Assert.Contains("style manager pair=English to Japanese style=Standard", err.ToString());
+        });
+        Assert.Contains("launch K15DictionaryBrowserLight.Application command=0 text=word pair=English to Japanese style=Standard", reports);
+        Assert.Contains("style manager pair=English to Japanese style=Standard", reports);
     }
 
     [Fact]

@@ -179,11 +179,8 @@ public class SearchTranslatorTests : SuiteTest
     public void StyleManagerItemsReachTheSuite()
     {
         Started();
-        var err = new System.IO.StringWriter();
-        Console.SetError(err);
-        Item<ToolStripMenuItem>("miStyleManager2").PerformClick();
-        Console.SetError(new System.IO.StreamWriter(Console.OpenStandardError()) { AutoFlush = true });
-        Assert.Contains("style manager pair=English to Japanese", err.ToString());
+        string reports = SuiteReports(() => Item<ToolStripMenuItem>("miStyleManager2").PerformClick());
+        Assert.Contains("style manager pair=English to Japanese", reports);
     }
 
     [Fact]

@@ -33,6 +33,7 @@ namespace DalleTia.ChineseSpeaker
             this.toolStripContainer = new System.Windows.Forms.ToolStripContainer();
             this.button1 = new System.Windows.Forms.Button();
             this.btStopSpeech = new System.Windows.Forms.Button();
+            this.btSetting = new System.Windows.Forms.Button();
             this.tbChinese = new System.Windows.Forms.TextBox();
             this.tmSpeech = new System.Windows.Forms.Timer(this.components);
             this.toolStripContainer.ContentPanel.SuspendLayout();
@@ -48,6 +49,7 @@ namespace DalleTia.ChineseSpeaker
             this.toolStripContainer.ContentPanel.AutoScroll = true;
             this.toolStripContainer.ContentPanel.Controls.Add(this.button1);
             this.toolStripContainer.ContentPanel.Controls.Add(this.btStopSpeech);
+            this.toolStripContainer.ContentPanel.Controls.Add(this.btSetting);
             this.toolStripContainer.ContentPanel.Controls.Add(this.tbChinese);
             this.toolStripContainer.ContentPanel.Size = new System.Drawing.Size(294, 122);
             this.toolStripContainer.Dock = System.Windows.Forms.DockStyle.Fill;
@@ -85,6 +87,16 @@ namespace DalleTia.ChineseSpeaker
             this.btStopSpeech.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText;
             this.btStopSpeech.UseVisualStyleBackColor = false;
             this.btStopSpeech.Click += new System.EventHandler(this.btStopSpeech_Click);
+            // 
+            // btSetting
+            // 
+            this.btSetting.Location = new System.Drawing.Point(139, 95);
+            this.btSetting.Name = "btSetting";
+            this.btSetting.Size = new System.Drawing.Size(72, 23);
+            this.btSetting.TabIndex = 2;
+            this.btSetting.Text = "設定";
+            this.btSetting.UseVisualStyleBackColor = true;
+            this.btSetting.Click += new System.EventHandler(this.btSetting_Click);
             // 
             // tbChinese
             // 
@@ -132,6 +144,7 @@ namespace DalleTia.ChineseSpeaker
 
         private System.Windows.Forms.ToolStripContainer toolStripContainer;
         private System.Windows.Forms.Button btStopSpeech;
+        private System.Windows.Forms.Button btSetting;
         private System.Windows.Forms.TextBox tbChinese;
         private System.Windows.Forms.Timer tmSpeech;
         private System.Windows.Forms.Button button1;

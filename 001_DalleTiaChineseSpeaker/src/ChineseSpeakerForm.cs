@@ -216,6 +216,13 @@ namespace DalleTia.ChineseSpeaker
                 m_longRate = (long)(((m_rate - 50.0) / 130.0) * 20.0) - 10;
                 key.Close();
             }
+
+            key = Registry.CurrentUser.OpenSubKey(c_regAppSubKey + c_regPrefSubKey);
+            if (key != null)
+            {
+                m_volume = (int)key.GetValue(c_regPrefVolumeEntry, m_volume);
+                key.Close();
+            }
         }
 
         private void SavePref()
@@ -332,6 +339,8 @@ namespace DalleTia.ChineseSpeaker
                     }
 
                     String str = "<LANG LANGID=\"" + m_language + "\">" + m_textCs + "</LANG>";
+                    m_SpVoice.Rate = (int)m_longRate;
+                    m_SpVoice.Volume = m_volume;
                     // SVSFlagsAsync returns at once. Completion is detected by tmSpeech_Tick
                     // polling the voice status every 300 ms.
                     m_SpVoice.Speak(str, SpeechVoiceSpeakFlags.SVSFlagsAsync);
@@ -420,6 +429,26 @@ namespace DalleTia.ChineseSpeaker
             StopSpeechCommand();
             // The stop button ends the applet, not just the current utterance.
             ExitCommand();
+        }
+
+        /// <summary>
+        /// Opens the settings dialog with the current volume and rate; OK takes its values for
+        /// the lines that follow. The suite's commands are ignored while it is open.
+        /// </summary>
+        private void btSetting_Click(object sender, EventArgs e)
+        {
+            m_modal = true;
+            using (SettingForm dialog = new SettingForm())
+            {
+                dialog.Volume = m_volume;
+                dialog.Rate = (int)m_longRate;
+                if (dialog.ShowDialog(this) == DialogResult.OK)
+                {
+                    m_volume = dialog.Volume;
+                    m_longRate = dialog.Rate;
+                }
+            }
+            m_modal = false;
         }
 
         private void StopSpeechCommand()

@@ -1,19 +1,27 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using DalleTia.ChineseSpeaker;
 using DalleTia.Interfaces;
 using Microsoft.Win32;
+using SpeechLib;
 using Xunit;
 
 public class ChineseSpeakerTests : IDisposable
 {
     const string AppKey = @"Software\DalleTia_Corp\KoryaV15\ChineseSpeaker";
+    const string SpeedKey = @"Software\DalleTia_Corp\KoryaV15\LVAgent\Speed";
     readonly string wavFolder = Path.Combine(Path.GetTempPath(), "speaker-" + Guid.NewGuid());
 
-    public ChineseSpeakerTests() { Environment.SetEnvironmentVariable("SPEECH_WAV_DIR", wavFolder); }
+    public ChineseSpeakerTests()
+    {
+        Environment.SetEnvironmentVariable("SPEECH_WAV_DIR", wavFolder);
+        Registry.CurrentUser.DeleteSubKeyTree(AppKey + @"\Pref", false);
+        Registry.CurrentUser.DeleteSubKeyTree(SpeedKey, false);
+    }
 
     public void Dispose() { Environment.SetEnvironmentVariable("SPEECH_WAV_DIR", null); }
 
@@ -83,8 +91,12 @@ public class ChineseSpeakerTests : IDisposable
     }
 
     [Fact]
-    public void BoundsAreRestoredFromTheRegistryAndSavedWithRateAndVolume()
+    public void BoundsAndVolumeAreRestoredFromTheRegistryAndSavedWithTheRate()
     {
+        using (RegistryKey pref = Registry.CurrentUser.CreateSubKey(AppKey + @"\Pref"))
+        {
+            pref.SetValue("Volume", 30);
+        }
         using (RegistryKey pos = Registry.CurrentUser.CreateSubKey(AppKey + @"\Pos"))
         {
             pos.SetValue("MainTop", 40);
@@ -103,7 +115,7 @@ public class ChineseSpeakerTests : IDisposable
         }
         using (RegistryKey pref = Registry.CurrentUser.OpenSubKey(AppKey + @"\Pref"))
         {
-            Assert.Equal(50, pref.GetValue("Volume"));
+            Assert.Equal(30, pref.GetValue("Volume"));
             Assert.Equal(0, pref.GetValue("Rate"));
         }
     }
@@ -119,17 +131,37 @@ public class ChineseSpeakerTests : IDisposable
     }
 
     [Fact]
-    public void SettingsDialogCopiesTheTrackBarsOnOkOnly()
+    public void SettingsDialogOpensFromTheSpeechWindowAndOnlyOkHandsItsValuesToTheVoice()
     {
-        foreach (string button in new[] { "btCancel", "btOk" })
+        using (RegistryKey speed = Registry.CurrentUser.CreateSubKey(SpeedKey))
         {
-            var dialog = new SettingForm { Volume = 30, Rate = -5 };
-            dialog.Show();
-            Assert.Equal(-5, Field<TrackBar>(dialog, "tkRate").Value);
-            Field<TrackBar>(dialog, "tkVolume").Value = 80;
-            Field<Button>(dialog, button).PerformClick();
-            Assert.Equal(button == "btOk" ? 80 : 30, dialog.Volume);
-            dialog.Dispose();
+            speed.SetValue("WordsPerMinuteE", 180);
         }
+        var form = new ChineseSpeakerForm();
+        var seen = new List<string>();
+        var answers = new Queue<string>(new[] { "btCancel", "btOk" });
+        SettingForm answered = null;
+        // The dialog is modal: a timer plays the person who moves its track bars and answers it.
+        var person = new Timer { Interval = 50 };
+        person.Tick += delegate
+        {
+            SettingForm dialog = Application.OpenForms.OfType<SettingForm>().FirstOrDefault();
+            if (dialog == null || dialog == answered || !dialog.Visible) return;
+            answered = dialog;
+            seen.Add(Field<TrackBar>(dialog, "tkRate").Value + " " + Field<TrackBar>(dialog, "tkVolume").Value + " " + Field<bool>(form, "m_modal"));
+            Field<TrackBar>(dialog, "tkRate").Value = -10;
+            Field<TrackBar>(dialog, "tkVolume").Value = 20;
+            Field<Button>(dialog, answers.Dequeue()).PerformClick();
+        };
+        person.Start();
+        Button setting = Field<Button>(form, "btSetting");
+        Run(form, 1, "一\n二\n三\n四", "Chinese", () => { setting.PerformClick(); setting.PerformClick(); });
+        person.Dispose();
+        Assert.Equal(new[] { "10 50 True", "10 50 True" }, seen);
+        SpVoiceClass voice = Field<SpVoiceClass>(form, "m_SpVoice");
+        Assert.Equal(-10, voice.Rate);
+        Assert.Equal(20, voice.Volume);
+        Assert.False(Field<bool>(form, "m_modal"));
+        Assert.Equal(4, Utterances);
     }
 }

@@ -31,19 +31,28 @@ namespace DalleTia.SearchTranslator
         {
             fXlateHelper.SetEnginePairAndPrefs(languagePair, styleName);
             // Page translates every text, InterlinearPage puts each translation under its original,
-            // HeaderOnly translates only the title, headings and links.
-            string pattern = (type == WebTranslationType.HeaderOnly) ? @"(<(?:title|h[1-6]|a)\b[^>]*>)([^<]+)" : @"(>)([^<]+)";
+            // HeaderOnly translates only the title, headings and links. The text of script and
+            // style elements stays as it is.
+            string pattern = @"(?i:<(script|style)\b[\s\S]*?</\1\s*>)|" + ((type == WebTranslationType.HeaderOnly) ? @"(<(?:title|h[1-6]|a)\b[^>]*>)([^<]+)" : @"(>)([^<]+)");
             string html = Regex.Replace(browser.DocumentText, pattern, m =>
             {
-                string original = m.Groups[2].Value;
-                if (original.Trim().Length == 0)
+                string original = m.Groups[3].Value;
+                if (m.Groups[1].Success || original.Trim().Length == 0)
                 {
                     return m.Value;
                 }
                 string translation = fXlateHelper.SyncTranslate(original);
-                return m.Groups[1].Value + ((type == WebTranslationType.InterlinearPage) ? original + "<br>" + translation : translation);
+                return m.Groups[2].Value + ((type == WebTranslationType.InterlinearPage) ? original + "<br>" + translation : translation);
             });
-            File.WriteAllText(fTranslatedFile, html);
+            // The copy's relative links, images and style sheets resolve against the original
+            // address, and its byte-order mark tells the browser that it is UTF-8.
+            if (!Regex.IsMatch(html, @"<base\b", RegexOptions.IgnoreCase))
+            {
+                string baseElement = "<base href=\"" + browser.Url.AbsoluteUri + "\">";
+                Match head = Regex.Match(html, @"<head\b[^>]*>", RegexOptions.IgnoreCase);
+                html = head.Success ? html.Insert(head.Index + head.Length, baseElement) : baseElement + html;
+            }
+            File.WriteAllText(fTranslatedFile, html, new System.Text.UTF8Encoding(true));
             browser.Navigate(new Uri(fTranslatedFile).AbsoluteUri + "#K15WebTrans|" + browser.Url.AbsoluteUri);
         }
 

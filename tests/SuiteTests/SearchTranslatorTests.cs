@@ -153,6 +153,15 @@ public class SearchTranslatorTests : SuiteTest
     }
 
     [Fact]
+    public void FirstStartWithManyPairsTakesThePairAndTheSiteInOneLanguage()
+    {
+        UsePairs("suite-pairs-many.txt");
+        Started();
+        Assert.Equal("Japanese to English", ChineseSpeakerTests.Field<string>(form, "fCurrentLanguagePair"));
+        Assert.Equal("Google (English)", Item<ToolStripDropDownButton>("btSearchSite").Text);
+    }
+
+    [Fact]
     public void WebPairAndStyleMenusChangeTheWebSide()
     {
         Started();
@@ -218,8 +227,11 @@ public class SearchTranslatorTests : SuiteTest
         watcher.RegistryChanged += delegate { fired++; };
         using (RegistryKey key = Registry.CurrentUser.CreateSubKey(@"Software\DalleTia_Corp\WatcherTest"))
         {
-            key.SetValue("a", "1");
+            foreach (string name in new[] { "a", "b", "c" }) key.SetValue(name, "1");
             watcher.Start(null);
+            // The same values written anew in another order: Mono keeps them in another order.
+            foreach (string name in new[] { "a", "b", "c" }) key.DeleteValue(name);
+            foreach (string name in new[] { "c", "a", "b" }) key.SetValue(name, "1");
             Pump(700);
             Assert.Equal(0, fired);
             key.SetValue("a", "2");
@@ -301,6 +313,7 @@ public class SearchTranslatorTests : SuiteTest
         Assert.Equal("2. 検索の実行", Guide("lblTitle").Text);
         Assert.False(Guide("btNext").Enabled);
         Search("本");
+        Application.DoEvents();
         Assert.Equal("3. 検索されましたか？", Guide("lblTitle").Text);
         Assert.False(Guide("btNext").Enabled);
         ((Button)Guide("btClose")).PerformClick();
@@ -318,6 +331,41 @@ public class SearchTranslatorTests : SuiteTest
         Assert.True(Guide("btNext").Enabled);
         ((Button)Guide("btNext")).PerformClick();
         Assert.Equal("3. 検索されましたか？", Guide("lblTitle").Text);
+        ((Button)Guide("btClose")).PerformClick();
+    }
+
+    [Fact]
+    public void GuideMovesOnWhenAnyTermButtonTakesAnotherTranslation()
+    {
+        Started();
+        Search("翻訳 本");
+        Item<ToolStripButton>("btGuide").PerformClick();
+        ((ListBox)Guide("lbScenarios")).SelectedIndex = 2;
+        ((Button)Guide("btNext")).PerformClick();
+        Assert.False(Guide("btNext").Enabled);
+        TermButtons[1].DropDownItems[1].PerformClick();
+        Application.DoEvents();
+        Assert.Equal("3. 検索されましたか？", Guide("lblTitle").Text);
+        ((Button)Guide("btClose")).PerformClick();
+    }
+
+    [Fact]
+    public void GuideStopsAtTheStyleStepWhenAPairChangeChangesTheStyleLabel()
+    {
+        using (RegistryKey key = Registry.CurrentUser.CreateSubKey(EtoJStyles))
+        {
+            key.SetValue("Standard", "一般");
+        }
+        Started();
+        ToolStripDropDownButton pairs = Item<ToolStripDropDownButton>("btLanguagePair");
+        pairs.DropDownItems[1].PerformClick();
+        Item<ToolStripDropDownButton>("btTranslateStyle").DropDownItems[1].PerformClick();
+        Item<ToolStripButton>("btGuide").PerformClick();
+        ((ListBox)Guide("lbScenarios")).SelectedIndex = 3;
+        ((Button)Guide("btNext")).PerformClick();
+        pairs.DropDownItems[0].PerformClick();
+        Application.DoEvents();
+        Assert.Equal("3. 翻訳スタイルを変更する場合", Guide("lblTitle").Text);
         ((Button)Guide("btClose")).PerformClick();
     }
 }

@@ -66,7 +66,7 @@ namespace DalleTia.Guidance
         private ToolTip fPointer = new ToolTip();
         private Scenario fScenario;
         private int fScene;
-        private object fPart;
+        private List<object> fParts = new List<object>();
         private EventInfo fPartEvent;
         private Delegate fPartHandler;
 
@@ -133,8 +133,9 @@ namespace DalleTia.Guidance
         }
 
         /// <summary>
-        /// Shows the scene, points at its part, and waits for the part's event where one is named;
-        /// a scene with no event, or whose part is not there yet, moves on when the person asks.
+        /// Shows the scene, points at its part, and waits for the event of each part of that name
+        /// where one is named; a scene with no event, or whose part is not there yet, moves on when
+        /// the person asks.
         /// </summary>
         private void ShowScene(int index)
         {
@@ -143,65 +144,83 @@ namespace DalleTia.Guidance
             Scene scene = fScenario.Scenes[index];
             fTitle.Text = scene.Title;
             fDetail.Text = scene.Detail;
-            fPart = (scene.UIParts == null) ? null : FindPart(fForm, scene.UIParts);
-            if (fPart != null && scene.Visible)
+            fParts = new List<object>();
+            if (scene.UIParts != null)
             {
-                string text = (scene.Tooltip == null) ? scene.Title : (string)fPart.GetType().GetProperty(scene.Tooltip).GetValue(fPart, null);
-                Rectangle bounds = PartBounds(fPart, scene.RelProp);
+                FindParts(fForm, scene.UIParts, fParts);
+            }
+            object part = (fParts.Count > 0) ? fParts[0] : null;
+            if (part != null && scene.Visible)
+            {
+                string text = (scene.Tooltip == null) ? null : (string)part.GetType().GetProperty(scene.Tooltip).GetValue(part, null);
+                // An empty text (Mono reads an unset ToolTipText as "") shows the scene's title.
+                if (string.IsNullOrEmpty(text))
+                {
+                    text = scene.Title;
+                }
+                Rectangle bounds = PartBounds(part, scene.RelProp);
                 fPointer.Show(text, fForm, bounds.Left, bounds.Bottom);
             }
-            if (fPart != null && scene.Event != null)
+            if (part != null && scene.Event != null)
             {
-                fPartEvent = fPart.GetType().GetEvent(scene.Event);
+                fPartEvent = part.GetType().GetEvent(scene.Event);
                 fPartHandler = Delegate.CreateDelegate(fPartEvent.EventHandlerType, this,
                     typeof(GuidanceExecutor).GetMethod("Part_Event", BindingFlags.NonPublic | BindingFlags.Instance));
-                fPartEvent.AddEventHandler(fPart, fPartHandler);
+                foreach (object each in fParts)
+                {
+                    fPartEvent.AddEventHandler(each, fPartHandler);
+                }
             }
             // The last scene asks the person to close the guide.
             fNext.Enabled = (fPartHandler == null) && (index < fScenario.Scenes.Length - 1);
         }
 
+        /// <summary>
+        /// Moves on once the form has handled the person's action, so that what the action itself
+        /// changes does not count for the next scene.
+        /// </summary>
         private void Part_Event(object sender, EventArgs e)
         {
-            ShowScene(fScene + 1);
+            int scene = fScene;
+            fForm.BeginInvoke((MethodInvoker)delegate
+            {
+                if (fGuide != null && fScene == scene)
+                {
+                    ShowScene(scene + 1);
+                }
+            });
         }
 
         private void EndScene()
         {
             if (fPartHandler != null)
             {
-                fPartEvent.RemoveEventHandler(fPart, fPartHandler);
+                foreach (object each in fParts)
+                {
+                    fPartEvent.RemoveEventHandler(each, fPartHandler);
+                }
                 fPartHandler = null;
             }
             fPointer.Hide(fForm);
         }
 
         /// <summary>
-        /// A control of the form, or an item of one of its tool strips, by name.
+        /// The controls of the form, and the items of its tool strips, of that name.
         /// </summary>
-        private static object FindPart(Control parent, string name)
+        private static void FindParts(Control parent, string name, List<object> parts)
         {
             foreach (Control control in parent.Controls)
             {
                 if (control.Name == name)
                 {
-                    return control;
+                    parts.Add(control);
                 }
                 if (control is ToolStrip)
                 {
-                    ToolStripItem[] items = ((ToolStrip)control).Items.Find(name, false);
-                    if (items.Length > 0)
-                    {
-                        return items[0];
-                    }
+                    parts.AddRange(((ToolStrip)control).Items.Find(name, false));
                 }
-                object found = FindPart(control, name);
-                if (found != null)
-                {
-                    return found;
-                }
+                FindParts(control, name, parts);
             }
-            return null;
         }
 
         /// <summary>
@@ -220,7 +239,12 @@ namespace DalleTia.Guidance
             if (relProp != null)
             {
                 Rectangle rel = (Rectangle)item.GetType().GetProperty(relProp).GetValue(item, null);
-                rel.Offset(item.Bounds.Location);
+                // Mono gives these bounds in the tool strip's coordinates already, .NET relative
+                // to the item.
+                if (Type.GetType("Mono.Runtime") == null)
+                {
+                    rel.Offset(item.Bounds.Location);
+                }
                 bounds = rel;
             }
             return fForm.RectangleToClient(item.Owner.RectangleToScreen(bounds));

@@ -36,7 +36,8 @@ namespace DalleTia.Controls
         }
 
         /// <summary>
-        /// The values under the key as one string: "name=data" a value.
+        /// The values under the key as one string: "name=data" a value, in the order of the names
+        /// (Mono rewrites a key in another order on each save).
         /// </summary>
         private string ReadValues()
         {
@@ -44,7 +45,7 @@ namespace DalleTia.Controls
             RegistryKey root = (path[0] == "HKEY_LOCAL_MACHINE") ? Registry.LocalMachine : Registry.CurrentUser;
             using (RegistryKey key = root.OpenSubKey(path[1]))
             {
-                return (key == null) ? "" : string.Join("\n", key.GetValueNames().Select(n => n + "=" + key.GetValue(n)).ToArray());
+                return (key == null) ? "" : string.Join("\n", key.GetValueNames().OrderBy(n => n, StringComparer.Ordinal).Select(n => n + "=" + key.GetValue(n)).ToArray());
             }
         }
 

@@ -83,7 +83,7 @@ namespace Microsoft.Office.Core
 
         public void Delete() { fOwner.fControls.Remove(this); }
 
-        /// <summary>What a person's click or choice does.</summary>
+        /// <summary>What a person's click or choice does; a disabled control does nothing.</summary>
         public abstract void Execute();
     }
 
@@ -116,7 +116,7 @@ namespace Microsoft.Office.Core
 
         public override void Execute()
         {
-            if (Change != null) Change(this);
+            if (Enabled && Change != null) Change(this);
         }
     }
 
@@ -132,7 +132,7 @@ namespace Microsoft.Office.Core
         public override void Execute()
         {
             bool cancelDefault = false;
-            if (Click != null) Click(this, ref cancelDefault);
+            if (Enabled && Click != null) Click(this, ref cancelDefault);
         }
     }
 

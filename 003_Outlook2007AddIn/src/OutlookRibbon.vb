@@ -224,6 +224,7 @@ Public Class OutlookRibbon
     End Sub
 
     Private Sub ChangeEnginePair()
+        fThisAddin.InitializeStyles()
         ribbon.InvalidateControl(fSelectStyleItemID)
         Dim EngineAvaiable As Boolean = fThisAddin.IsEngineAvailable()
         If (IsEngineEnable <> EngineAvaiable) Then

@@ -18,6 +18,7 @@ Public Class AddInTests
             Try
                 Diagnostics.Process.GetProcessById(CInt(started.Groups(1).Value)).Kill()
             Catch ex As ArgumentException
+            Catch ex As InvalidOperationException
             End Try
         Next
         Environment.SetEnvironmentVariable("SUITE_PAIRS", Nothing)
@@ -147,6 +148,20 @@ Public Class AddInTests
         Assert.Equal(1, host.Callback("K14_SelectStyle", "getSelectedItemIndex", style))
         Assert.True(host.Callback("K14_Translation1Overwrite", "getEnabled", host.Control("K14_Translation1Overwrite")))
         Assert.True(host.Callback("K14_AddinSpeech", "getEnabled", host.Control("K14_AddinSpeech")))
+    End Sub
+
+    <Fact>
+    Public Sub RibbonStyleDropdownFollowsAPairChangeAtOnce()
+        Environment.SetEnvironmentVariable("SUITE_PAIRS", "suite-pairs-many.txt")
+        Loaded()
+        Dim style = host.Control("K14_SelectStyle")
+        host.Callback("K14_SelectSource", "onAction", host.Control("K14_SelectSource"), "", 2)
+        host.Callback("K14_SelectTarget", "onAction", host.Control("K14_SelectTarget"), "", 2)
+        Assert.False(host.Callback("K14_SelectStyle", "getEnabled", style))
+        Assert.Equal(0, host.Callback("K14_SelectStyle", "getItemCount", style))
+        host.Callback("K14_SelectTarget", "onAction", host.Control("K14_SelectTarget"), "", 3)
+        Assert.True(host.Callback("K14_SelectStyle", "getEnabled", style))
+        Assert.Equal(2, host.Callback("K14_SelectStyle", "getItemCount", style))
     End Sub
 
     <Fact>

@@ -16,7 +16,7 @@ public class SuiteJoinTests : SuiteTest
     {
         foreach (Match started in Regex.Matches(suite.ToString(), @"started (\d+):"))
         {
-            try { Process.GetProcessById(int.Parse(started.Groups[1].Value)).Kill(); } catch (ArgumentException) { }
+            try { Process.GetProcessById(int.Parse(started.Groups[1].Value)).Kill(); } catch (ArgumentException) { } catch (InvalidOperationException) { }
         }
         Console.SetError(new StreamWriter(Console.OpenStandardError()) { AutoFlush = true });
         Environment.SetEnvironmentVariable("SPEECH_WAV_DIR", null);

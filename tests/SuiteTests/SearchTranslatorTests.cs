@@ -34,6 +34,7 @@ public class SearchTranslatorTests : SuiteTest
     public override void Dispose()
     {
         if (form != null) form.Dispose();
+        Registry.CurrentUser.DeleteSubKeyTree(EtoJStyles, false);
         base.Dispose();
     }
 

@@ -109,6 +109,9 @@ namespace DalleTia.ChineseSpeaker
                 {
                     txt = new List<String>();
                 }
+                // A new text replaces the lines of the previous one and is read from its first line.
+                txt.Clear();
+                count = 0;
 
                 switch (m_commnad)
                 {
@@ -265,7 +268,7 @@ namespace DalleTia.ChineseSpeaker
             m_SpVoice = new SpVoiceClass();
 
             // The conversion engine is created only if a class carrying its ProgID is loaded.
-            // Otherwise m_engineCtCs stays null and ConvertCtCs leaves m_textCs unchanged.
+            // Otherwise m_engineCtCs stays null and ConvertCtCs passes the text on unconverted.
             if (AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic).SelectMany(a => a.GetExportedTypes()).Any(t => ((System.Runtime.InteropServices.ProgIdAttribute[])t.GetCustomAttributes(typeof(System.Runtime.InteropServices.ProgIdAttribute), false)).Any(p => p.Value == kProgID_ChineseEngine)))
             {
                 m_engineCtCs = new LVCtCsTranslationEngineLib.TranslationEngineClass();
@@ -460,6 +463,10 @@ namespace DalleTia.ChineseSpeaker
                     // Speak with null text and SVSFPurgeBeforeSpeak purges current and queued
                     // speech.
                     m_SpVoice.Speak(null, SpeechVoiceSpeakFlags.SVSFPurgeBeforeSpeak);
+                    // No line follows the purged one until speech is started again.
+                    tmSpeech.Stop();
+                    m_speaking = false;
+                    UpdateControl();
                 }
             }
             catch
@@ -493,6 +500,8 @@ namespace DalleTia.ChineseSpeaker
 
         private bool ConvertCtCs()
         {
+            // Without the engine, or when it fails, the line is spoken as it came.
+            m_textCs = m_textChinese;
             try
             {
                 if (m_engineCtCs != null)
@@ -504,7 +513,6 @@ namespace DalleTia.ChineseSpeaker
             }
             catch
             {
-                // On failure m_textCs keeps its previous value.
                 return false;
             }
             return true;

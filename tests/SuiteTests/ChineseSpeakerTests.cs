@@ -91,6 +91,27 @@ public class ChineseSpeakerTests : IDisposable
     }
 
     [Fact]
+    public void ANewTextReplacesTheLinesBeingReadAndAnotherCommandStopsThem()
+    {
+        var form = new ChineseSpeakerForm();
+        var applet = (IKoryaAppletInterface)form;
+        Assert.Equal(new[] { "一", "四", "五" }, Run(form, 1, "一\n二\n三", "Chinese", () => applet.SetCommandParam(1, "四\n五", "Chinese", "")));
+
+        form = new ChineseSpeakerForm();
+        bool openAfterASecond = false;
+        List<string> shown = Run(form, 1, "六\n七", "Chinese", () =>
+        {
+            applet = (IKoryaAppletInterface)form;
+            applet.SetCommandParam(2, "", "Chinese", "");
+            var later = new Timer { Interval = 1000 };
+            later.Tick += delegate { later.Dispose(); openAfterASecond = !form.IsDisposed; form.Close(); };
+            later.Start();
+        });
+        Assert.True(openAfterASecond);
+        Assert.Equal(new[] { "六" }, shown);
+    }
+
+    [Fact]
     public void BoundsAndVolumeAreRestoredFromTheRegistryAndSavedWithTheRate()
     {
         using (RegistryKey pref = Registry.CurrentUser.CreateSubKey(AppKey + @"\Pref"))

@@ -65,6 +65,7 @@ namespace Microsoft.Office.Core
         }
 
         public int Count { get { return fControls.Count; } }
+        public CommandBarControl this[object Index] { get { return fControls[Convert.ToInt32(Index) - 1]; } }
 
         public IEnumerator GetEnumerator() { return new List<CommandBarControl>(fControls).GetEnumerator(); }
     }

@@ -23,6 +23,8 @@ namespace Microsoft.Office.Interop.Outlook
         public Inspectors Inspectors { get; private set; }
 
         public Explorer ActiveExplorer() { return Explorers.Count > 0 ? Explorers[1] : null; }
+        /// <summary>The message window on top: the one opened last.</summary>
+        public Inspector ActiveInspector() { return Inspectors.Count > 0 ? Inspectors[Inspectors.Count] : null; }
     }
 
     public class Explorers

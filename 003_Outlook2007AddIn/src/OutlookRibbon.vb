@@ -139,7 +139,7 @@ Public Class OutlookRibbon
         Dim wordApp As Word.Application
         Dim wordDoc As Word.Document
 
-        wordApp = fThisAddin.Application.Inspectors(1).WordEditor.Application
+        wordApp = fThisAddin.Application.ActiveInspector().WordEditor.Application
         wordDoc = wordApp.ActiveDocument
         If wordDoc.ProtectionType = Word.WdProtectionType.wdNoProtection Then
             Return IsEngineEnable
@@ -152,7 +152,7 @@ Public Class OutlookRibbon
         Dim wordApp As Word.Application
         Dim wordDoc As Word.Document
 
-        wordApp = fThisAddin.Application.Inspectors(1).WordEditor.Application
+        wordApp = fThisAddin.Application.ActiveInspector().WordEditor.Application
         wordDoc = wordApp.ActiveDocument
         If wordDoc.ProtectionType = Word.WdProtectionType.wdNoProtection Then
             Return IsEngineEnable

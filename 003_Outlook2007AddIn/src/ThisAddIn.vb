@@ -192,6 +192,10 @@ Public NotInheritable Class ThisAddIn
         Dim nNumberOfEngines As Integer
         Dim oToolBarAtribute As New ToolBarAtribute
 
+        ' Outlook started only to show an item has no explorer, and so no toolbar.
+        If Me.Application.ActiveExplorer() Is Nothing Then
+            Return False
+        End If
         g_CommandBars = Me.Application.ActiveExplorer.CommandBars
         ' An existing toolbar with the same name is reused but emptied. Its controls are recreated
         ' below so the WithEvents fields point at live controls. If no such bar exists, a new one
@@ -199,9 +203,11 @@ Public NotInheritable Class ThisAddIn
         For Each oCommandBar In g_CommandBars
             If oCommandBar.Name = fToolBarName Then
                 g_CommandBar = oCommandBar
-                For Each oControl In g_CommandBar.Controls
-                    oControl.Delete()
-                Next
+                ' Deleting the first control each time empties the bar; deleting while
+                ' enumerating would skip every other control.
+                Do While g_CommandBar.Controls.Count > 0
+                    g_CommandBar.Controls(1).Delete()
+                Loop
             End If
         Next
         If g_CommandBar Is Nothing Then
@@ -387,11 +393,15 @@ Public NotInheritable Class ThisAddIn
 
     ''' <summary>
     ''' Saves the toolbar settings, then deletes the bar, which is rebuilt at the next startup. It
-    ''' runs both when the first explorer closes and at shutdown.
+    ''' runs both when the first explorer closes and at shutdown; a bar that is already deleted,
+    ''' or was never built, is left alone.
     ''' </summary>
     Private Function TerminateToolBar() As Boolean
 
         AddinLib_InToolbar.SaveEngineStatus(fRegistrySubkey_InToolbar)
+        If g_CommandBar Is Nothing Then
+            Return True
+        End If
         g_CommandBar.Visible = False
 
         Dim oCommandBar As Microsoft.Office.Core.CommandBar
@@ -401,6 +411,7 @@ Public NotInheritable Class ThisAddIn
                 Exit For
             End If
         Next
+        g_CommandBar = Nothing
 
         Return True
 
@@ -704,7 +715,9 @@ Err_Sub:
         InitializeToolBar()
 
         '---get the first Explorer to handle its Close event
-        g_MyExplorer = Application.Explorers.Item(1)
+        If Application.Explorers.Count > 0 Then
+            g_MyExplorer = Application.Explorers.Item(1)
+        End If
 
     End Sub
 
@@ -768,7 +781,7 @@ Err_Sub:
     End Function
 
     ''' <summary>
-    ''' Reads the selected text from the Word editor of the first open inspector. It returns "" with
+    ''' Reads the selected text from the Word editor of the active inspector. It returns "" with
     ''' a message when there is no document or the selection is collapsed. Callers pass the result
     ''' on even when it is "".
     ''' </summary>
@@ -778,14 +791,14 @@ Err_Sub:
 
         Dim strSelText As String = ""
 
-        If Me.Application.Inspectors.Item(1).WordEditor.Application.ActiveDocument Is Nothing Then
+        If Me.Application.ActiveInspector().WordEditor.Application.ActiveDocument Is Nothing Then
 
             MsgBox(ERROR_NO_TEXT, MsgBoxStyle.Information, AddinName)
             Return strSelText
 
         End If
 
-        Dim app As Microsoft.Office.Interop.Word.Application = Me.Application.Inspectors.Item(1).WordEditor.Application
+        Dim app As Microsoft.Office.Interop.Word.Application = Me.Application.ActiveInspector().WordEditor.Application
 
         If app.Selection.Text.Length = 0 Then
             MsgBox(ERROR_NO_TEXT, MsgBoxStyle.Information, AddinName)
@@ -927,7 +940,8 @@ Err_Sub:
     ''' <summary>
     ''' Translates the collected block and writes the result into the document. Overwrite mode types
     ''' over the selected block. Insert mode collapses to the block's end and adds a line break plus
-    ''' the translation. It always returns 1, even when the error path was taken.
+    ''' the translation. It returns -1 when the translation was cancelled, and 1 otherwise, even
+    ''' when the error path was taken.
     ''' </summary>
     Private Function NormalTranslate() As Long
 
@@ -937,6 +951,10 @@ Err_Sub:
         Dim r As Microsoft.Office.Interop.Word.Range
 
         strTrans = AddinLib.SyncTranslate(m_strSource)
+        ' A cancel while the engine translates leaves the block as it is.
+        If AddinLib.IsCancel() Then
+            Return -1
+        End If
         If Not AddinLib.IsDoubleBytesLanguage(AddinLib.CurrentEngineTarget) Then
             ' A single-byte target gets a trailing space, so the next block's translation does not
             ' run into this one.
@@ -1111,7 +1129,7 @@ Error_TranlateSentences:
     End Function
 
     ''' <summary>
-    ''' Works on the Word editor of the first open inspector. Text is translated only for a normal,
+    ''' Works on the Word editor of the active inspector. Text is translated only for a normal,
     ''' non-empty selection. The result is True whenever the selection was non-empty, regardless of
     ''' what TranslateSentences returned.
     ''' </summary>
@@ -1129,7 +1147,7 @@ Error_TranlateSentences:
 
         m_bInsert = bInsert
 
-        myInspector = Me.Application.Inspectors.Item(1).WordEditor.Application
+        myInspector = Me.Application.ActiveInspector().WordEditor.Application
 
         If myInspector.Selection.Text.Length = 0 Then
 

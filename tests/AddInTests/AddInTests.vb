@@ -56,6 +56,15 @@ Public Class AddInTests
         Assert.NotNull(Microsoft.Win32.Registry.CurrentUser.OpenSubKey(StatusKey & "\Outlook 2007\Ribbon"))
         Loaded()
         Assert.Equal(2, CType(host.Toolbar("K14_ToobarEngie"), CommandBarComboBox).ListIndex)
+
+        ' Outlook started only to show an item: no explorer, no toolbar, the ribbon still works.
+        host = New OutlookHost("hello world" & vbCr)
+        CType(host.Application.ActiveExplorer(), _Explorer).Close()
+        host.Load()
+        host.Document.Range(0, 11).Select()
+        host.Callback("K14_Translation1Overwrite", "onAction", host.Control("K14_Translation1Overwrite"))
+        Assert.Equal("こんにちは 世界" & vbCr, host.Document.Text)
+        host.AddIn.OnShutdown()
     End Sub
 
     <Fact>
@@ -175,6 +184,15 @@ Public Class AddInTests
         host.Document.Range(0, 11).Select()
         host.Callback("K14_TranslationInsert", "onAction", host.Control("K14_TranslationInsert"))
         Assert.Equal("hello world" & Chr(11) & "こんにちは 世界" & vbCr, host.Document.Text)
+
+        ' The window on top is translated, not the first one opened.
+        Loaded("hello world" & vbCr)
+        Dim second As New Microsoft.Office.Interop.Word.Document("good morning" & vbCr, "Arial", 10)
+        host.Application.Inspectors.Add(second)
+        second.Range(0, 12).Select()
+        host.Callback("K14_Translation1Overwrite", "onAction", host.Control("K14_Translation1Overwrite"))
+        Assert.Equal("良い 朝" & vbCr, second.Text)
+        Assert.Equal("hello world" & vbCr, host.Document.Text)
     End Sub
 
     <Fact>

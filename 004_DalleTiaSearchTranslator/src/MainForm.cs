@@ -188,7 +188,7 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
             {
                 string lang = filters.GetValue(0) as string;
                 int j = 1;
-                while (lang == "Japanese")
+                while (lang == "Japanese" && filters.Length > j)
                 {
                     if (filters.Length >= j)
                     {
@@ -303,7 +303,6 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
         bindingSourceSites.Position = (int)btSearchSite.DropDownItems[mapCurIdx].Tag;
 
         bindingSourceSites.Position = fCurrentSearchSite;
-        bindingSourceSites.CurrentChanged += new EventHandler(bindingSourceSites_CurrentChanged);
         SetSearchSiteImage(fSearchSites[fCurrentSearchSite]);
 
         // ツールバーサイズ調整
@@ -1043,8 +1042,8 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
                 this.fForceTranslateNavigation = fAutoTranslateWeb && (fSearchSites[fCurrentSearchSite].Lang != "Japanese");
                 string address = site.Url;
 
-                // The text is appended without escaping. Navigate escapes the whole address.
-                address += text;
+                // The text is escaped as a query value, so '#', '&' and '+' stay part of it.
+                address += Uri.EscapeDataString(text);
                 Navigate(address);
             }
         }
@@ -1061,9 +1060,9 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
 
         try
         {
-            // Spaces and quotes are percent-encoded. An address that cannot be escaped is dropped
-            // without navigating.
-            string encodedString = Uri.EscapeUriString(address);
+            // Spaces and quotes are percent-encoded, and escapes already in the address are kept.
+            // An address that cannot be escaped is dropped without navigating.
+            string encodedString = new Uri(address).AbsoluteUri;
             webBrowser.Navigate(encodedString);
         }
         catch (UriFormatException)
@@ -1279,7 +1278,7 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
         // 各単語はスペースで分かれている
         StringBuilder cb = new StringBuilder(1024);
         // Each term is quoted and followed by a space. For example "red" and "car" give "\"red\"
-        // \"car\" " with a trailing space, which Navigate escapes.
+        // \"car\" " with a trailing space, which GoNavigate escapes.
         foreach (ToolStripDropDownButton term in fTermButtons)
         {
             cb.Append('"');

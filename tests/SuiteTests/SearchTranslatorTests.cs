@@ -160,6 +160,15 @@ public class SearchTranslatorTests : SuiteTest
         Started();
         Assert.Equal("Japanese to English", ChineseSpeakerTests.Field<string>(form, "fCurrentLanguagePair"));
         Assert.Equal("Google (English)", Item<ToolStripDropDownButton>("btSearchSite").Text);
+        form.Dispose();
+
+        // A suite with Japanese alone still starts.
+        string japaneseOnly = System.IO.Path.GetTempFileName();
+        System.IO.File.WriteAllText(japaneseOnly, "Japanese to Japanese");
+        UsePairs(japaneseOnly);
+        Started();
+        System.IO.File.Delete(japaneseOnly);
+        Assert.Equal("Japanese to Japanese", ChineseSpeakerTests.Field<string>(form, "fCurrentLanguagePair"));
     }
 
     [Fact]

@@ -832,6 +832,7 @@ namespace AddinCommonLibrary
                 // folder null, and the exception ends up in the catch as false.
                 RegistryKey regKey = Registry.LocalMachine.OpenSubKey(fHelpInfoKey);
                 string destinationFolder = (string)regKey.GetValue(fHelpInfoName);
+                regKey.Close();
                 // file is appended without a separator, so it must begin with a backslash, the
                 // same as c_execTranslatorAssistantLight.
                 string helpPath = destinationFolder + @"\AddinFiles" + file;

@@ -187,7 +187,6 @@ Public NotInheritable Class ThisAddIn
         IsEngineEnable = AddinLib_InToolbar.EngineAvailable
 
         Dim oCommandBar As Microsoft.Office.Core.CommandBar
-        Dim oControl As Microsoft.Office.Core.CommandBarControl
         Dim nBarWidthMag As Integer
         Dim nNumberOfEngines As Integer
         Dim oToolBarAtribute As New ToolBarAtribute

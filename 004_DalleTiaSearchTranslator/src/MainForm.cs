@@ -190,11 +190,8 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
                 int j = 1;
                 while (lang == "Japanese" && filters.Length > j)
                 {
-                    if (filters.Length >= j)
-                    {
-                        lang = filters.GetValue(j) as string;
-                        ++j;
-                    }
+                    lang = filters.GetValue(j) as string;
+                    ++j;
                 }
 
                 fCurrentLanguagePair = "Japanese to " + lang;

@@ -164,18 +164,18 @@ namespace AddinCommonLibrary
                     if (fXlateHelper.IsEngineAvailable(this.fEnginePair) == 0)
                     {
                         bool found = false;
-                        foreach (string xxSource in fSourceLanguages)
+                        foreach (string source in fSourceLanguages)
                         {
-                            foreach (string xxTarget in fTargetLanguages)
+                            foreach (string target in fTargetLanguages)
                             {
                                 // The candidate is built with " to " so that
                                 // EnginePairToSourceTarget and the registry values keep the same
                                 // "<source> to <target>" form.
-                                fEnginePair = xxSource + " to " + xxTarget;
+                                fEnginePair = source + " to " + target;
                                 if (fXlateHelper.IsEngineAvailable(this.fEnginePair) != 0)
                                 {
-                                    this.fSourceLanguage = xxSource;
-                                    this.fTargetLanguage = xxTarget;
+                                    this.fSourceLanguage = source;
+                                    this.fTargetLanguage = target;
                                     found = true;
                                     break;
                                 }
@@ -703,7 +703,7 @@ namespace AddinCommonLibrary
             {
                 // A bCancel of 0 is treated as a cancel. If the flag cannot be read, the
                 // translation is treated as cancelled too.
-                cancel = fVBAHelper.bCancel == 0 ? true : false;
+                cancel = fVBAHelper.bCancel == 0;
             }
             catch 
             {
@@ -712,7 +712,7 @@ namespace AddinCommonLibrary
 
             // On a cancel, the flag cleared by SyncTranslate is restored so IsTranslationOK
             // reports true again.
-            if (true == cancel) 
+            if (cancel) 
             {
                 g_TranslationOK = true;
             }

@@ -565,18 +565,18 @@ Public NotInheritable Class ThisAddIn
             End If
         End If
 
-        Dim triage As Object
+        Dim itemCopy As Object
         ' The translation goes into a copy of the item, so the original is never modified.
-        triage = itemSource.Copy
+        itemCopy = itemSource.Copy
 
         Select Case itemSource.Class
             ' Notes get only a new body. In the Outlook object model a note's Subject is taken
             ' from its body and cannot be set.
             Case Is = OlObjectClass.olNote
                 If bBoth Then
-                    triage.Body = Trim(itemSource.Body) & vbCrLf & vbCrLf & sTrans
+                    itemCopy.Body = Trim(itemSource.Body) & vbCrLf & vbCrLf & sTrans
                 Else
-                    triage.Body = sTrans
+                    itemCopy.Body = sTrans
                 End If
             Case Else
                 Dim Pos As Integer
@@ -586,20 +586,20 @@ Public NotInheritable Class ThisAddIn
                 ' subject of "[J]" followed by the trimmed original subject. Without " to ", Pos
                 ' is 0 and the fourth character of the name is used.
                 Pos = InStr(1, AddinLib_InToolbar.CurrentEnginePair, " to ", vbTextCompare)
-                triage.Subject = "[" & Mid(AddinLib_InToolbar.CurrentEnginePair, Pos + 4, 1) & "]" & Trim(itemSource.Subject)
+                itemCopy.Subject = "[" & Mid(AddinLib_InToolbar.CurrentEnginePair, Pos + 4, 1) & "]" & Trim(itemSource.Subject)
                 If bBoth Then
-                    triage.Body = Trim(itemSource.Body) & vbCrLf & vbCrLf & sTrans
+                    itemCopy.Body = Trim(itemSource.Body) & vbCrLf & vbCrLf & sTrans
                 Else
-                    triage.Body = sTrans
+                    itemCopy.Body = sTrans
                 End If
         End Select
 
         ' The copy is saved before it is displayed so it persists even if the window is closed
         ' without saving.
-        triage.Save()
-        triage.Display()
+        itemCopy.Save()
+        itemCopy.Display()
 
-        triage = Nothing
+        itemCopy = Nothing
 
 Exit_Sub:
         Exit Sub
@@ -985,7 +985,7 @@ Err_Sub:
         If m_bInsert Then
             m_wdSelection.Collapse(WdCollapseDirection.wdCollapseEnd)
             m_wdSelection.Font.Name = m_strDstFont
-            m_wdSelection.TypeText(Chr(11) & strTrans)
+            m_wdSelection.TypeText(Chr(lvxCodeCR) & strTrans)
             ' Setting the font back after typing makes later typing at the insertion point use the
             ' original font again.
             m_wdSelection.Font.Name = strCurrentFont
@@ -1003,7 +1003,7 @@ Error_NormalTranslate:
 
         If m_bInsert Then
             m_wdSelection.Collapse(WdCollapseDirection.wdCollapseEnd)
-            m_wdSelection.TypeText(Chr(11) & strTrans)
+            m_wdSelection.TypeText(Chr(lvxCodeCR) & strTrans)
         Else
             m_wdSelection.TypeText(strTrans)
         End If
@@ -1021,9 +1021,9 @@ Error_NormalTranslate:
         Dim strSource As String
         Dim bSpace As Boolean
         Dim bBlock As Boolean
-        Dim bRetCode As Long
+        Dim lReturnCode As Long
 
-        bRetCode = 1
+        lReturnCode = 1
         ' Asc can return a negative value for a double-byte character, so both negative codes and
         ' codes of 32 or more count as text belonging to the current block.
         If (Asc(myChar.Text) >= 32) Or (Asc(myChar.Text) < 0) Then
@@ -1043,11 +1043,11 @@ Error_NormalTranslate:
             Else
                 strSource = myChar.Text
             End If
-        ElseIf (Asc(myChar.Text) = 9) Then
+        ElseIf (Asc(myChar.Text) = lvxCodeTAB) Then
             bSpace = False
             bBlock = True
             strSource = " "
-        ElseIf (Asc(myChar.Text) = 11) Then
+        ElseIf (Asc(myChar.Text) = lvxCodeCR) Then
             bSpace = False
             bBlock = True
             If Not AddinLib.IsDoubleBytesLanguage(AddinLib.CurrentEngineSource) Then
@@ -1056,9 +1056,9 @@ Error_NormalTranslate:
                 strSource = ""
             End If
         Else
-            bRetCode = TermTransBlock()
+            lReturnCode = TermTransBlock()
             InitTransBlock()
-            Return bRetCode
+            Return lReturnCode
         End If
         If (bBlock) Then
             ' The block range starts at its first character and is stretched to the end of each
@@ -1072,7 +1072,7 @@ Error_NormalTranslate:
         End If
         m_strSource = m_strSource & strSource
 
-        Return bRetCode
+        Return lReturnCode
     End Function
 #End Region
 
@@ -1102,7 +1102,7 @@ Error_NormalTranslate:
             ' A paragraph mark that is the very last character of the remaining range is left
             ' untouched. Translated text is therefore typed before it, and the paragraph the
             ' selection ended in keeps its formatting.
-            If (Asc(myChar.Text) = 13) And (myTransRange.Start = myTransRange.End - 1) Then
+            If (Asc(myChar.Text) = lvxCodeCRLF) And (myTransRange.Start = myTransRange.End - 1) Then
                 Exit While
             End If
             ' The range is shrunk before the character is handed on, so every pass consumes
@@ -1136,7 +1136,7 @@ Error_TranlateSentences:
         '翻訳処理の実行
         On Error Resume Next
 
-        Dim myInspector As Microsoft.Office.Interop.Word.Application
+        Dim wordApp As Microsoft.Office.Interop.Word.Application
         Dim myRange As Microsoft.Office.Interop.Word.Range
         Dim myTransRange As Microsoft.Office.Interop.Word.Range
         Dim lReturnCode As Long
@@ -1146,25 +1146,25 @@ Error_TranlateSentences:
 
         m_bInsert = bInsert
 
-        myInspector = Me.Application.ActiveInspector().WordEditor.Application
+        wordApp = Me.Application.ActiveInspector().WordEditor.Application
 
-        If myInspector.Selection.Text.Length = 0 Then
+        If wordApp.Selection.Text.Length = 0 Then
 
             MsgBox(ERROR_NO_TEXT, MsgBoxStyle.Information, AddinName)
             Return TranslationOverwrite
 
         End If
 
-        m_wdSelection = myInspector.Selection()
-        myRange = myInspector.Selection.Range()
+        m_wdSelection = wordApp.Selection()
+        myRange = wordApp.Selection.Range()
 
         AddinLib.ShowCancelDialog()
 
         ' The cancel dialog is shown even when the selection type is not normal; in that case
         ' nothing is translated and the dialog is hidden again at once.
-        If myInspector.Selection.Type = WdSelectionType.wdSelectionNormal Then
+        If wordApp.Selection.Type = WdSelectionType.wdSelectionNormal Then
 
-            myTransRange = myInspector.Selection.Range
+            myTransRange = wordApp.Selection.Range
             lReturnCode = TranslateSentences(myTransRange)
 
         End If

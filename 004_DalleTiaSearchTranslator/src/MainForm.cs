@@ -37,7 +37,7 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
             SetStyle2(strStyleName, false);
             // Text of 1 to 100 characters is searched, and only while the search toolbar is
             // enabled, which it is not during navigation.
-            if (strCommand.Length > 0 && strCommand.Length <= 100 && tsTranslationSearch.Enabled)
+            if (strCommand.Length > 0 && strCommand.Length <= kMaxCommandStringLen && tsTranslationSearch.Enabled)
             {
                 txSource.Text = strCommand;
                 GoSearch();
@@ -135,7 +135,7 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
             pPolicy = 0x3;    // URLPOLICY_DISALLOW
             return 0; // S_OK
         }
-        return -2146697199;  //  0x800C0011  INET_E_DEFAULT_ACTION
+        return InternetSecurityManagerHelper.INET_E_DEFAULT_ACTION;  //  0x800C0011
     }
 
     #endregion
@@ -182,8 +182,8 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
                 (fXlateHelper.IsEngineAvailable(fCurrentLanguagePair) == 0) || (fXlateHelper.IsEngineAvailable(fCurrentWebLanguagePair) == 0))
         {
             // 言語ペアが設定されていなければ最初に検索サイトに登録されている言語を使う
-            var fLPairClass = new FILTERLANGUAGESLib.FilterLanguagePairClass();
-            Array filters = fLPairClass.GetFilteringLanguages() as Array;
+            var lPairClass = new FILTERLANGUAGESLib.FilterLanguagePairClass();
+            Array filters = lPairClass.GetFilteringLanguages() as Array;
             if (filters != null)
             {
                 string lang = filters.GetValue(0) as string;
@@ -872,8 +872,8 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
                 fLanguagePairMenu.ClearLanguageCheck();
                 (btRevLanguagePair.DropDownItems[0] as ToolStripMenuItem).Checked = true;
 
-                Image fMenuImage = btNoTranslation.Image.Clone() as Image;
-                btRevLanguagePair.Image = fMenuImage;
+                Image menuImage = btNoTranslation.Image.Clone() as Image;
+                btRevLanguagePair.Image = menuImage;
                 btRevLanguagePair.ToolTipText = fMenuNoTranslation.Text;
                 btRevTranslateStyle.Enabled = fUseTranslationSearch;
                 btRevTranslateStyle.Text = fMenuNoTranslation.Text;
@@ -1251,12 +1251,12 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
             foreach (string tranText in foundTexts)
             {
                 tsi = listTranslated.DropDownItems.Add(tranText);
-                tsi.Font = new Font(StyleFontName, (float)StyleFontSize);
+                tsi.Font = new Font(StyleFontName, StyleFontSize);
             }
 
         // Add Source Term
         tsi = listTranslated.DropDownItems.Add(aWord);
-        tsi.Font = new Font(DictionaryFontName, (float)DictionaryFontSize);
+        tsi.Font = new Font(DictionaryFontName, DictionaryFontSize);
 
         listTranslated.DropDownItemClicked += new ToolStripItemClickedEventHandler(listTranslated_DropDownItemClicked);
         listTranslated.DisplayStyle = ToolStripItemDisplayStyle.ImageAndText;
@@ -1335,25 +1335,25 @@ public partial class MainForm : Form, DalleTia.Interfaces.IKoryaAppletInterface
         // the toolbars. While a translation is pending, only a page whose address contains the
         // recorded host and path does this. If a translation was just started (bRedirect), the
         // controls stay disabled until the translated page arrives.
-        if (!bRedirect && ( e.Url != null && e.Url.AbsoluteUri.ToString().Contains(this.fTranslatingUrl) ) )
+        if (!bRedirect && ( e.Url != null && e.Url.AbsoluteUri.Contains(this.fTranslatingUrl) ) )
         {
             if (e.Url.ToString() != "about:blank")
             {
                 this.fForceTranslateNavigation = false;
                 this.fTranslatingUrl = "";
             }
-            bool flag = e.Url != null;
+            bool hasUrl = e.Url != null;
 
             // 戻る、進むボタン
             btGoBack.Enabled = webBrowser.CanGoBack;
             btGoForward.Enabled = webBrowser.CanGoForward;
             // メニュー
-            btLanguagePair.Enabled = flag;
-            btTranslateStyle.Enabled = flag;
+            btLanguagePair.Enabled = hasUrl;
+            btTranslateStyle.Enabled = hasUrl;
             btTranslateWeb.Enabled = true;
             btStopTranslate.Enabled = false;
             // Internet Explorer へ送信ボタン
-            btSendBrowser.Enabled = flag;
+            btSendBrowser.Enabled = hasUrl;
 
             // サーチ翻訳
             tsTranslationSearch.Enabled = true;

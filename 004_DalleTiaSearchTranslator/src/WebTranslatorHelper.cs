@@ -80,7 +80,7 @@ namespace DalleTia.SearchTranslator
     /// </summary>
     public class InternetSecurityManagerHelper
     {
-        private const int INET_E_DEFAULT_ACTION = -2146697199;
+        public const int INET_E_DEFAULT_ACTION = -2146697199;
 
         private WebBrowser fBrowser;
 

@@ -42,11 +42,11 @@ namespace DalleTia.ChineseSpeaker
         private bool m_modal = false;
 
         private String[] data;
-        private List<String> txt;
-        private int count;
+        private List<String> m_lines;
+        private int m_lineIndex;
         #endregion
 
-        #region IKoreAppletInterface メンバ
+        #region IKoryaAppletInterface メンバ
         /// <summary>
         /// Entry point for the host. It stores the command, language and text, then queues
         /// DoCommand on the UI thread. Exceptions are swallowed, so a failed call is dropped
@@ -105,13 +105,13 @@ namespace DalleTia.ChineseSpeaker
                 // Current speech is cut off before new text is loaded.
                 StopSpeechCommand();
 
-                if (txt == null)
+                if (m_lines == null)
                 {
-                    txt = new List<String>();
+                    m_lines = new List<String>();
                 }
                 // A new text replaces the lines of the previous one and is read from its first line.
-                txt.Clear();
-                count = 0;
+                m_lines.Clear();
+                m_lineIndex = 0;
 
                 switch (m_commnad)
                 {
@@ -135,25 +135,25 @@ namespace DalleTia.ChineseSpeaker
                                 {
                                     if (s.Length > 0)
                                     {
-                                        txt.Add(s);
+                                        m_lines.Add(s);
                                     }
                                 }
 
-                                // Only line txt[count] is spoken here. Each following line is
-                                // started by tmSpeech_Tick when the previous one finishes.
-                                tbChinese.Text = txt[count];
+                                // Only line m_lines[m_lineIndex] is spoken here. Each following
+                                // line is started by tmSpeech_Tick when the previous one finishes.
+                                tbChinese.Text = m_lines[m_lineIndex];
 
                                 // English (409) and Japanese (411) are spoken as given. Everything
                                 // else is converted from traditional to simplified Chinese first.
                                 if ((m_language == "409") | (m_language == "411"))
                                 {
-                                    m_textCs = txt[count];
+                                    m_textCs = m_lines[m_lineIndex];
                                 }
                                 else
                                 {
                                     // ConvertCtCs reads m_textChinese, so the current line must be
                                     // copied there before the call.
-                                    m_textChinese = txt[count];
+                                    m_textChinese = m_lines[m_lineIndex];
                                     ConvertCtCs();
                                 }
 
@@ -372,20 +372,20 @@ namespace DalleTia.ChineseSpeaker
                 // window closes after the last one.
                 if (status.dwRunningState == (uint)SpeechLib.SpeechRunState.SRSEDone)
                 {
-                    if (txt.Count > 0)
+                    if (m_lines.Count > 0)
                     {
-                        if (count < txt.Count - 1)
+                        if (m_lineIndex < m_lines.Count - 1)
                         {
-                            count++;
-                            tbChinese.Text = txt[count];
+                            m_lineIndex++;
+                            tbChinese.Text = m_lines[m_lineIndex];
 
                             if ((m_language == "409") | (m_language == "411"))
                             {
-                                m_textCs = txt[count];
+                                m_textCs = m_lines[m_lineIndex];
                             }
                             else
                             {
-                                m_textChinese = txt[count];
+                                m_textChinese = m_lines[m_lineIndex];
                                 ConvertCtCs();
                             }
 
@@ -395,7 +395,7 @@ namespace DalleTia.ChineseSpeaker
                         {
                             // After the last line the list is emptied and the window closes
                             // itself.
-                            txt.Clear();
+                            m_lines.Clear();
                             tmSpeech.Stop();
                             m_speaking = false;
                             UpdateControl();
